@@ -63,19 +63,20 @@ Namespace UserDefault
 
         Public Sub Aktiviere(ByVal Breite As Integer, ByVal Hoehe As Integer)
             MYFASTVGA.Puffer = New Bitmap(Breite, Hoehe)
+            MYFASTVGA.PufferG = Graphics.FromImage(MYFASTVGA.Puffer)
         End Sub
 
         Public Sub DeAktiviere()
+            MYFASTVGA.PufferG.Dispose()
             MYFASTVGA.Puffer.Dispose()
         End Sub
     End Class
 
     Public Class cFastVGA
         Friend Puffer As Bitmap
-        Private PufferG As Graphics
+        Friend PufferG As Graphics
 
         Public Sub StartSynchronisation()
-            PufferG = Graphics.FromImage(Puffer)
             PufferG.Clear(Color.Black)
         End Sub
 
@@ -84,7 +85,6 @@ Namespace UserDefault
         End Sub
 
         Public Sub EndeSynchronisation(ByVal G As Graphics)
-            PufferG.Dispose()
             G.DrawImageUnscaled(Puffer, 0, 0)
         End Sub
     End Class
