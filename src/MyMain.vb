@@ -24,9 +24,7 @@ Module MyMain
                 Beep()
                 mychar = tempChar
             End If
-            tempChar = Nothing
-            Dim myParaOut As String = "Key." & mychar
-            MYUSER.MYFASTVGAANIMATION.MYFASTVGA.TextAusgabe(0, 5, myParaOut, True)
+            MYUSER.MYFASTVGAANIMATION.MYFASTVGA.TextAusgabe(0, 5, "Key." & mychar, True)
             MYUSER.MYFASTVGAANIMATION.MYFASTVGA.EndeSynchronisation(MYUSER.GetPictureG)
         Loop Until MYUSER.CheckViewPort
         ' Teardown runs in reverse order of setup.
